@@ -48,8 +48,8 @@ Public Class ConsultationList
             ' The default window runs from 4 hours ago to 15 minutes ahead. Invariant culture
             ' keeps the day/month order and AM/PM text in the same "dd/MM/yyyy hh:mm tt" form that
             ' ConvertToDate parses later.
-            txtReqTo.Value = DateTime.Now.AddMinutes(15).ToString("dd/MM/yyyy hh:mm tt", Globalization.CultureInfo.InvariantCulture)
-            txtReqFrom.Value = DateTime.Now.AddHours(-4).ToString("dd/MM/yyyy hh:mm tt", Globalization.CultureInfo.InvariantCulture)
+            txtReqTo.Value = DateTime.Now.AddMinutes(15).ToString("dd/MM/yyyy hh:mm tt", System.Globalization.CultureInfo.InvariantCulture)
+            txtReqFrom.Value = DateTime.Now.AddHours(-4).ToString("dd/MM/yyyy hh:mm tt", System.Globalization.CultureInfo.InvariantCulture)
             Dim objgen As New GenFunction
             objgen.CheckSession()
             txtptno.Focus()
