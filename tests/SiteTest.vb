@@ -16,6 +16,7 @@ Public MustInherit Class SiteTest
         Dim options As New ChromeOptions With {.BinaryLocation = "/usr/bin/chromium"}
         options.AddArguments("--headless", "--no-sandbox", "--disable-gpu", "--disable-background-networking",
                              "--disable-component-update", "--disable-sync", "--no-first-run")
+        options.SetLoggingPreference(LogType.Browser, LogLevel.All)
         Driver = New ChromeDriver(ChromeDriverService.CreateDefaultService("/usr/bin", "chromedriver"), options)
     End Sub
 
@@ -53,9 +54,11 @@ Public MustInherit Class SiteTest
         Wait(Function() IsStale(grid))
     End Sub
 
-    Protected Sub Wait(ByVal condition As Func(Of Boolean))
-        Call New WebDriverWait(Driver, TimeSpan.FromSeconds(20)).Until(Function(d) condition())
-    End Sub
+    Protected Function Wait(Of T)(ByVal condition As Func(Of T)) As T
+        Dim waiter As New WebDriverWait(Driver, TimeSpan.FromSeconds(20))
+        waiter.IgnoreExceptionTypes(GetType(NoAlertPresentException))
+        Return waiter.Until(Function(d) condition())
+    End Function
 
     Private Shared Function IsStale(ByVal element As IWebElement) As Boolean
         Try

@@ -45,6 +45,11 @@ Namespace Cylaza.Sysatro.CAS.Domain
             Return Query("SELECT cmc_checkinslno FROM chart_checkin WHERE cmc_ptno = @ptno AND cmc_slno = @slno", "ptno", ptNo, "slno", slNo)
         End Function
 
+        ' The doctors whose names hold the text.
+        Public Function GetDoctors(ByVal name As String) As DataTable
+            Return Query("SELECT docode, doname FROM doctor WHERE doname ILIKE '%' || @name || '%' ORDER BY doname", "name", name)
+        End Function
+
     End Class
 
 End Namespace

@@ -1,0 +1,1 @@
+<%@ WebService Language="VB" CodeBehind="DoctorService.asmx.vb" Class="DoctorService" %>
