@@ -47,6 +47,22 @@ Public Class ConsultationListTests
     End Sub
 
     <Fact>
+    Public Sub Job6_TheTrackIconShowsTheChartsMovementsInTheOverlay()
+        Dim tracked As Integer = Consult("OPA", -60, "D1", "0000000123")
+        Consult("OPA", -90, "D2", "0000000123")
+        Dim other As Integer = Consult("OPB", -60, "D1", "0000000123")
+        Sql("INSERT INTO chart_checkin VALUES ('CK1', '0000000123', @p0, now() - interval '10 minutes', 'Clinic 2')," &
+            " ('CK1', '0000000123', @p0, now() - interval '50 minutes', 'Records room'), ('CK2', '0000000123', @p1, now(), 'Ward 5')", tracked, other)
+        SignIn("OPA")
+        Dim icons = Driver.FindElements(By.CssSelector("#grdChartList tr")).Skip(1).Select(Function(r) r.FindElements(By.ClassName("track")).Count).ToArray()
+        Assert.Equal({0, 1}, icons)
+        Driver.FindElement(By.ClassName("track")).Click()
+        Wait(Function() Driver.FindElement(By.Id("divchartmove")).Displayed)
+        Driver.SwitchTo().Frame(Driver.FindElement(By.Id("iFrameGraphPage")))
+        Assert.Equal({"Records room", "Clinic 2"}, Driver.FindElements(By.CssSelector("#grdMovement td:last-child")).Select(Function(c) c.Text.Trim()).ToArray())
+    End Sub
+
+    <Fact>
     Public Sub Job8_AFailedQueryIsLoggedAndTheGridKeepsItsRows()
         Consult("OPA", -60, "D1", "0000000123")
         SignIn("OPA")

@@ -30,7 +30,7 @@ Public Class PageScriptTests
         Wait(Function() Rows().Count = 0)
     End Sub
 
-    ' Opens the box's date-time picker and clicks the day, then the hour.
+    ' Opens the box's date-time picker and picks the day, then the hour.
     Private Sub Pick(ByVal box As String, ByVal time As Date)
         Driver.FindElement(By.Id(box)).Click()
         Dim picker As IWebElement = Wait(Function() Driver.FindElements(By.CssSelector(".xdsoft_datetimepicker")).FirstOrDefault(Function(p) p.Displayed))
@@ -38,8 +38,10 @@ Public Class PageScriptTests
         While picker.FindElements(By.CssSelector(day)).Count = 0
             picker.FindElement(By.CssSelector(".xdsoft_prev")).Click()
         End While
-        picker.FindElement(By.CssSelector(day)).Click()
-        Driver.ExecuteScript("arguments[0].click()", picker.FindElement(By.CssSelector(".xdsoft_time[data-hour='" & time.Hour & "']")))
+        ' The picker redraws its days and hours after each click, so a click is tried again on the redrawn element.
+        For Each target As String In {day, ".xdsoft_time[data-hour='" & time.Hour & "']"}
+            Wait(Function() Driver.ExecuteScript("arguments[0].click(); return true", picker.FindElement(By.CssSelector(target))))
+        Next
     End Sub
 
     <Fact>

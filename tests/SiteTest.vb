@@ -56,7 +56,7 @@ Public MustInherit Class SiteTest
 
     Protected Function Wait(Of T)(ByVal condition As Func(Of T)) As T
         Dim waiter As New WebDriverWait(Driver, TimeSpan.FromSeconds(20))
-        waiter.IgnoreExceptionTypes(GetType(NoAlertPresentException))
+        waiter.IgnoreExceptionTypes(GetType(NoAlertPresentException), GetType(StaleElementReferenceException))
         Return waiter.Until(Function(d) condition())
     End Function
 

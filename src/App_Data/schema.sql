@@ -29,8 +29,11 @@ CREATE TABLE op_consultation (
     ptc_scanned char(1) NOT NULL DEFAULT 'N'
 );
 
+-- A chart check-in for a consultation, one row for each time the chart moved.
 CREATE TABLE chart_checkin (
     cmc_checkinslno varchar(20) NOT NULL,
     cmc_ptno varchar(10) NOT NULL,
-    cmc_slno integer NOT NULL
+    cmc_slno integer NOT NULL,
+    cmc_movedate timestamp,
+    cmc_location varchar(50)
 );

@@ -7,7 +7,7 @@ Namespace Cylaza.Sysatro.CAS.Domain
             Using con As New NpgsqlConnection(WebConfigurationManager.AppSettings("MRDConnection")),
                   cmd As New NpgsqlCommand(sql, con)
                 For i As Integer = 0 To values.Length - 1 Step 2
-                    cmd.Parameters.AddWithValue(values(i), values(i + 1))
+                    cmd.Parameters.AddWithValue(values(i), If(values(i + 1), DBNull.Value))
                 Next
                 Using adapter As New NpgsqlDataAdapter(cmd)
                     adapter.Fill(table)
@@ -43,6 +43,12 @@ Namespace Cylaza.Sysatro.CAS.Domain
         ' The chart check-ins of the patient's chart for the consultation.
         Public Function GetPatientTrack(ByVal ptNo As String, ByVal reqDate As Date, ByVal slNo As Integer, ByVal bkSlNo As Object) As DataTable
             Return Query("SELECT cmc_checkinslno FROM chart_checkin WHERE cmc_ptno = @ptno AND cmc_slno = @slno", "ptno", ptNo, "slno", slNo)
+        End Function
+
+        ' The movements of the patient's chart under the check-in, oldest first.
+        Public Function GetChartMovement(ByVal checkInSlNo As String, ByVal ptNo As String) As DataTable
+            Return Query("SELECT cmc_movedate, cmc_location FROM chart_checkin WHERE cmc_checkinslno = @checkin AND cmc_ptno = @ptno" &
+                         " AND cmc_movedate IS NOT NULL ORDER BY cmc_movedate", "checkin", checkInSlNo, "ptno", ptNo)
         End Function
 
         ' The doctors whose names hold the text.

@@ -239,7 +239,6 @@
                                 <iframe id="iFrameGraphPage" runat="server"></iframe>
                                 
                             </div>
-                            </div>
                         </ContentTemplate>
                     </asp:UpdatePanel>
                 </div>

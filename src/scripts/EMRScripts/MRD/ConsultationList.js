@@ -1,5 +1,6 @@
 // The consultation list's own script: the date pickers, warnings, the scrolling grid, the doctor
-// picker and Close. The page is redrawn by partial postbacks, so its events are bound on document.
+// picker, chart tracking and Close. The page is redrawn by partial postbacks, so its events are
+// bound on document.
 
 function Showdatepicker() {
     $('#txtReqFrom, #txtReqTo').datetimepicker({ format: 'd/m/Y h:i A' });
@@ -53,6 +54,14 @@ $(document).on('click', '#doctorlist li', function () {
     $('#txtDoctor').val($(this).text());
     $('#hidDocCode').val($(this).data('code'));
     $('#doctorlist').remove();
+});
+
+// A row's track icon shows the movements of its chart check-in in the Chart Movement overlay.
+$(document).on('click', '.track', function () {
+    var row = $(this).closest('tr');
+    $('#hdnslno').val(row.find('[id*=hdnchkinslno]').val());
+    $('#hdnptid').val(row.find('[id*=hidPtNODup]').val());
+    $('#btngrph').click();
 });
 
 $(document).on('click', '#btnwindowClose', function () {
