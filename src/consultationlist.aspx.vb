@@ -135,7 +135,7 @@ Public Class ConsultationList
             tblchartList.Columns.Add("MultipleVisit")
             ''This is for multiple visit
             Dim pentd As New DataTable
-            If txtReqTo.Value <> "" And txtReqFrom.Value <> "" Then
+            If ChkDate.Checked = True And txtReqTo.Value <> "" And txtReqFrom.Value <> "" Then
                 pentd = objChartList1.GetMultipleVisit(CStr(fromDate.Date), CStr(toDate.Date), PatNo)
             Else
                 pentd = objChartList1.GetMultipleVisit(Nothing, Nothing, PatNo)
@@ -155,7 +155,7 @@ Public Class ConsultationList
                     ' A check-in number is copied only when at least one track row has a non-empty
                     ' one; otherwise the cell gets an empty string, never DBNull.
                     If dtchecked.Select("cmc_checkinslno<>''").Count() > 0 Then
-                        dr("CHECKINSLNO") = dtchecked.Rows(0).Item("cmc_checkinslno")
+                        dr("CHECKINSLNO") = dtchecked.Select("cmc_checkinslno<>''")(0).Item("cmc_checkinslno")
 
                     Else
                         dr("CHECKINSLNO") = ""

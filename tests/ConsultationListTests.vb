@@ -28,6 +28,13 @@ Public Class ConsultationListTests
         Driver.FindElement(By.Id("txtptno")).SendKeys("999")
         Show()
         Assert.Empty(Rows())
+        ' Without the date filter every date is searched, and the multiple-visit mark counts every visit.
+        Driver.ExecuteScript("document.getElementById('ChkDate').checked = false;")
+        Driver.FindElement(By.Id("txtptno")).Clear()
+        Driver.FindElement(By.Id("txtptno")).SendKeys("456")
+        Consult("OPA", -600, "D1", "0000000456")
+        Show()
+        Assert.Equal(2, Driver.FindElements(By.CssSelector("#grdChartList img[title='Multiple visit']")).Count)
     End Sub
 
     <Fact>
