@@ -2,7 +2,7 @@ Public Class ConsultationListTests
     Inherits SiteTest
 
     <Fact>
-    Public Sub Job1_SignInListsTheOutletsConsultationsInTheDefaultWindow()
+    Public Sub SignInListsTheOutletsConsultationsInTheDefaultWindow()
         Consult("OPA", -60, "D1", "0000000123")
         Consult("OPA", -120, "D2", "0000000456")
         Consult("OPA", -300, "D1", "0000000456")
@@ -15,7 +15,7 @@ Public Class ConsultationListTests
     End Sub
 
     <Fact>
-    Public Sub Job2_SearchByPatientIdShowsTheStoredNumberAndItsConsultations()
+    Public Sub SearchByPatientIdShowsTheStoredNumberAndItsConsultations()
         Consult("OPA", -60, "D1", "0000000123")
         Consult("OPA", -90, "D2", "0000000456")
         Consult("OPA", -120, "D2", "0000000123")
@@ -38,7 +38,7 @@ Public Class ConsultationListTests
     End Sub
 
     <Fact>
-    Public Sub Job5_RowsShowTheTokenAndInfoMarks()
+    Public Sub RowsShowTheTokenAndInfoMarks()
         Dim marked As Integer = Consult("OPA", -60, "D1", "0000000123")
         Consult("OPA", -90, "D2", "0000000456")
         Consult("OPA", -120, "D2", "0000000123")
@@ -54,7 +54,7 @@ Public Class ConsultationListTests
     End Sub
 
     <Fact>
-    Public Sub Job6_TheTrackIconShowsTheChartsMovementsInTheOverlay()
+    Public Sub TheTrackIconShowsTheChartsMovementsInTheOverlay()
         Dim tracked As Integer = Consult("OPA", -60, "D1", "0000000123")
         Consult("OPA", -90, "D2", "0000000123")
         Dim other As Integer = Consult("OPB", -60, "D1", "0000000123")
@@ -70,7 +70,7 @@ Public Class ConsultationListTests
     End Sub
 
     <Fact>
-    Public Sub Job8_AFailedQueryIsLoggedAndTheGridKeepsItsRows()
+    Public Sub AFailedQueryIsLoggedAndTheGridKeepsItsRows()
         Consult("OPA", -60, "D1", "0000000123")
         SignIn("OPA")
         Dim log As String = Path.Combine(Root, "src/App_Data/Error.log")

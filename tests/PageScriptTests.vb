@@ -10,7 +10,7 @@ Public Class PageScriptTests
     End Sub
 
     <Fact>
-    Public Sub Job3_DatesPickedWithThePickerListTheirConsultationsAndABlankFromIsRefused()
+    Public Sub DatesPickedWithThePickerListTheirConsultationsAndABlankFromIsRefused()
         Dim day As Date = Date.Today.AddDays(-3)
         For Each hour As Integer In {10, 14, 20}
             Consult("OPA", CInt((day.AddHours(hour) - Date.Now).TotalMinutes), If(hour = 14, "D2", "D1"), "0000000123")
@@ -45,7 +45,7 @@ Public Class PageScriptTests
     End Sub
 
     <Fact>
-    Public Sub Job4_APickedDoctorFiltersTheListUntilTheDoctorIsEmptied()
+    Public Sub APickedDoctorFiltersTheListUntilTheDoctorIsEmptied()
         Consult("OPA", -60, "D1", "0000000123")
         Consult("OPA", -90, "D2", "0000000456")
         SignIn("OPA")
@@ -60,7 +60,7 @@ Public Class PageScriptTests
     End Sub
 
     <Fact>
-    Public Sub Job7_CloseClosesTheListsWindow()
+    Public Sub CloseClosesTheListsWindow()
         SignIn("OPA")
         Driver.ExecuteScript("window.open(arguments[0], 'list')", Url & "/MRD/ConsultationList.aspx")
         Driver.SwitchTo().Window(Driver.WindowHandles.Last())
