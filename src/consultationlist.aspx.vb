@@ -134,20 +134,20 @@ Public Class ConsultationList
             ' These columns are added after the query, so both loops below give every row a value.
             tblchartList.Columns.Add("MultipleVisit")
             ''This is for multiple visit
-            Dim pentd As New DataTable
+            Dim tblMultipleVisit As New DataTable
             If ChkDate.Checked = True And txtReqTo.Value <> "" And txtReqFrom.Value <> "" Then
-                pentd = objChartList1.GetMultipleVisit(CStr(fromDate.Date), CStr(toDate.Date), PatNo)
+                tblMultipleVisit = objChartList1.GetMultipleVisit(CStr(fromDate.Date), CStr(toDate.Date), PatNo)
             Else
-                pentd = objChartList1.GetMultipleVisit(Nothing, Nothing, PatNo)
+                tblMultipleVisit = objChartList1.GetMultipleVisit(Nothing, Nothing, PatNo)
             End If
             tblchartList.Columns.Add("CHECKINSLNO")
             Dim dtchecked As New DataTable
             For Each dr As DataRow In tblchartList.Rows
-                Dim ques As Date
+                Dim reqDate As Date
                 Dim d1 As Object
                 d1 = (dr("REQDATE"))
-                If Not IsDBNull(dr("REQDATE")) Then ques = dr("REQDATE")
-                dtchecked = objChartList1.GetPatientTrack(dr("ptno"), ques, dr("SLNO"), dr("BK_SLNO"))
+                If Not IsDBNull(dr("REQDATE")) Then reqDate = dr("REQDATE")
+                dtchecked = objChartList1.GetPatientTrack(dr("ptno"), reqDate, dr("SLNO"), dr("BK_SLNO"))
 
                 If dtchecked IsNot Nothing _
                           AndAlso dtchecked.Rows.Count > 0 Then
@@ -166,15 +166,15 @@ Public Class ConsultationList
                 End If
 
             Next
-            If pentd IsNot Nothing _
-                             AndAlso pentd.Rows.Count > 0 Then
+            If tblMultipleVisit IsNot Nothing _
+                             AndAlso tblMultipleVisit.Rows.Count > 0 Then
 
                 For Each dr As DataRow In tblchartList.Rows
 
 
                     ' A row is flagged "Y" when its patient number appears in the multiple-visit
                     ' result, and "N" otherwise, including when that result is empty.
-                    If pentd.Select("Pt_no='" & dr.Item("PTNO") & "'", "").Count() > 0 Then
+                    If tblMultipleVisit.Select("Pt_no='" & dr.Item("PTNO") & "'", "").Count() > 0 Then
                         dr.Item("MultipleVisit") = "Y"
 
                     Else
