@@ -50,8 +50,7 @@ Public Class ConsultationList
             ' ConvertToDate parses later.
             txtReqTo.Value = DateTime.Now.AddMinutes(15).ToString("dd/MM/yyyy hh:mm tt", System.Globalization.CultureInfo.InvariantCulture)
             txtReqFrom.Value = DateTime.Now.AddHours(-4).ToString("dd/MM/yyyy hh:mm tt", System.Globalization.CultureInfo.InvariantCulture)
-            Dim objgen As New GenFunction
-            objgen.CheckSession()
+            _genFun.CheckSession()
             txtptno.Focus()
             optChartout.Checked = True
             FillConsultationList()
@@ -62,14 +61,12 @@ Public Class ConsultationList
     End Sub
     'Start Fills the table with Consultation List
     Public Function FillConsultationList() As Boolean
-        Dim tblchartReturnedList As New DataTable
         Dim tblchartList As New DataTable
         Dim objPatient As New Cylaza.Sysatro.CAS.Domain.PatientBLL
         Dim fromDate, toDate As Date
         Dim PatNo As String = ""
         Dim objChartList As New Cylaza.Sysatro.CAS.Domain.MRDRequestChartBLL
         Dim DocCode As String = ""
-        Dim objChartList1 As New Cylaza.Sysatro.CAS.Domain.MRDRequestChartBLL
 
         Try
 
@@ -136,18 +133,16 @@ Public Class ConsultationList
             ''This is for multiple visit
             Dim tblMultipleVisit As New DataTable
             If ChkDate.Checked = True And txtReqTo.Value <> "" And txtReqFrom.Value <> "" Then
-                tblMultipleVisit = objChartList1.GetMultipleVisit(CStr(fromDate.Date), CStr(toDate.Date), PatNo)
+                tblMultipleVisit = objChartList.GetMultipleVisit(CStr(fromDate.Date), CStr(toDate.Date), PatNo)
             Else
-                tblMultipleVisit = objChartList1.GetMultipleVisit(Nothing, Nothing, PatNo)
+                tblMultipleVisit = objChartList.GetMultipleVisit(Nothing, Nothing, PatNo)
             End If
             tblchartList.Columns.Add("CHECKINSLNO")
             Dim dtchecked As New DataTable
             For Each dr As DataRow In tblchartList.Rows
                 Dim reqDate As Date
-                Dim d1 As Object
-                d1 = (dr("REQDATE"))
                 If Not IsDBNull(dr("REQDATE")) Then reqDate = dr("REQDATE")
-                dtchecked = objChartList1.GetPatientTrack(dr("ptno"), reqDate, dr("SLNO"), dr("BK_SLNO"))
+                dtchecked = objChartList.GetPatientTrack(dr("ptno"), reqDate, dr("SLNO"), dr("BK_SLNO"))
 
                 If dtchecked IsNot Nothing _
                           AndAlso dtchecked.Rows.Count > 0 Then
@@ -324,8 +319,7 @@ Public Class ConsultationList
             End If
 
         Catch ex As Exception
-            Dim _gen As New GenFunction
-            _gen.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod().Name _
+            _genFun.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod().Name _
                                                       & " , Exception: " & ex.Message & " Exception Path : " & _
                                                       HttpContext.Current.Request.RawUrl, ex, "", "")
 
